@@ -7,7 +7,7 @@ using System.Drawing;
 namespace ExcelExportLib
 {
     [XmlRoot("Border")]
-    public class ExcelCellStyleBorder : IXmlSerializable
+    public partial class ExcelCellStyleBorder : IXmlSerializable
     {
         /// <summary>
         /// All four stay null until set. Null values and LineStyle None are left out of the output.

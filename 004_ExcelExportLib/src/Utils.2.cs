@@ -6,7 +6,7 @@ using System.Drawing;
 
 namespace ExcelExportLib
 {
-	static class Utils
+	static partial class Utils
 	{
 		/// <summary>
 		/// Nullable overloads write nothing when the value is null; the non-nullable ones always
@@ -35,47 +35,11 @@ namespace ExcelExportLib
 			}
 		}
 
-		public static void WriteExcelAttribute(this XmlWriter writer, string localName, bool value)
-		{
-			writer.WriteAttributeString(localName, XmlConvert.ToString(value));
-		}
-
-		public static void WriteExcelAttribute(this XmlWriter writer, string localName, bool? value)
-		{
-			if (value.HasValue)
-			{
-				writer.WriteAttributeString(localName, XmlConvert.ToString(value.Value));
-			}
-		}
-
-		public static void WriteExcelAttribute(this XmlWriter writer, string localName, double value)
-		{
-			// XmlConvert keeps a dot as the decimal separator whatever the thread culture, so 10.5
-			// is written as "10.5".
-			writer.WriteAttributeString(localName, XmlConvert.ToString(value));
-		}
-
-		public static void WriteExcelAttribute(this XmlWriter writer, string localName, double? value)
-		{
-			if (value.HasValue)
-			{
-				writer.WriteAttributeString(localName, XmlConvert.ToString(value.Value));
-			}
-		}
-
 		public static void WriteExcelAttribute(this XmlWriter writer, string localName, eFontFamily? value)
 		{
 			if (value.HasValue)
 			{
-				writer.WriteAttributeString(localName, value.ToString());
-			}
-		}
-
-		public static void WriteExcelAttribute(this XmlWriter writer, string localName, eFontUnderline? value)
-		{
-			if (value.HasValue)
-			{
-				writer.WriteAttributeString(localName, value.ToString());
+				writer.WriteAttributeString("ss", localName, null, value.ToString());
 			}
 		}
 
@@ -87,76 +51,9 @@ namespace ExcelExportLib
 			}
 		}
 
-		public static void WriteExcelAttribute(this XmlWriter writer, string localName, Color value)
-		{
-			writer.WriteAttributeString(localName, GetHTML(value));
-		}
-
-		public static void WriteExcelAttribute(this XmlWriter writer, string localName, Color? value)
-		{
-			if (value.HasValue)
-			{
-				writer.WriteAttributeString(localName, GetHTML(value.Value));
-			}
-		}
-
-		public static void WriteExcelAttribute(this XmlWriter writer, string localName, int value)
-		{
-			writer.WriteAttributeString(localName, XmlConvert.ToString(value));
-		}
-
-		public static void WriteExcelAttribute(this XmlWriter writer, string localName, int? value)
-		{
-			if (value.HasValue)
-			{
-				writer.WriteAttributeString(localName, XmlConvert.ToString(value.Value));
-			}
-		}
-
-		public static void WriteExcelAttribute(this XmlWriter writer,string localName, string value)
-		{
-			if (value != null)
-			{
-				writer.WriteAttributeString(localName, value);
-			}
-		}
-
 		public static void WriteExcelAttribute(this XmlWriter writer, string localName, XmlQualifiedName value)
 		{
 			writer.WriteAttributeString(localName, value.ToString());
-		}
-
-		/// <summary>
-		/// Enum arguments without a specific nullable overload land here and are always written by
-		/// name.
-		/// </summary>
-		public static void WriteExcelAttribute(this XmlWriter writer, string localName, Enum value)
-		{
-			writer.WriteAttributeString(localName, value.ToString());
-		}
-
-		public static void WriteExcelAttribute(this XmlWriter writer, string localName, eVerticalAlignment? value)
-		{
-			if (value.HasValue)
-			{
-				writer.WriteAttributeString(localName, value.ToString());
-			}
-		}
-
-		public static void WriteExcelAttribute(this XmlWriter writer, string localName, eHorizontalAlignment? value)
-		{
-			if (value.HasValue)
-			{
-				writer.WriteAttributeString(localName, value.ToString());
-			}
-		}
-
-		public static void WriteExcelAttribute(this XmlWriter writer, string localName, eBackgroundPattern? value)
-		{
-			if (value.HasValue)
-			{
-				writer.WriteAttributeString(localName, value.ToString());
-			}
 		}
 
 		/// <summary>

@@ -5,7 +5,7 @@ using System;
 
 namespace ExcelExportLib 
 {
-    public static class Utils 
+    public static partial class Utils 
     {
         /// <summary>
         /// Builds the date part as year, then month and day zero-padded to two digits (month 3, day

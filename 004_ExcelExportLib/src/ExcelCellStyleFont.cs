@@ -83,6 +83,7 @@ namespace ExcelExportLib
         {
             writer.WriteExcelAttribute("FontName", Name);
             writer.WriteExcelAttribute("Charset", Charset);
+            writer.WriteExcelAttribute("Family", FontFamily);
             writer.WriteExcelAttribute("Bold", Bold);
             writer.WriteExcelAttribute("Italic", Italic);
             writer.WriteExcelAttribute("Underline", Underline);

@@ -106,7 +106,7 @@ namespace ExcelExportLib
                             // "-03-05T" followed by the time.
                             xmlWriter.WriteElementString("Created", Utils.GetExcelDate(CreationDate));
                             xmlWriter.WriteElementString("Company", Company);
-                            xmlWriter.WriteElementString("Version", "11.9999");
+                            xmlWriter.WriteElementString("Version", Version);
                         xmlWriter.WriteEndElement();
 
                          xmlWriter.WriteStartElement("ExcelWorkbook");
@@ -121,6 +121,10 @@ namespace ExcelExportLib
                             // ExcelCellStyle.styles is what gets written.
                             if (CheckStylesBeforeSaving)
                                 ExcelCellStyle.CleanUpStyles(this);
+
+                            ExcelCellStyle defaultStyle;
+                            if (ExcelCellStyle.styles.TryGetValue("Default", out defaultStyle))
+                                defaultStyle.Font.Name = DocumentFont;
 
                             // styles is static, so every document saved in the same process writes
                             // the same style set.

@@ -53,7 +53,7 @@ namespace ExcelExportLib
         public static void WriteExcelAttribute(this XmlWriter writer, string name, Color? color)
         {
             if (color != null)
-                writer.WriteAttributeString("ss", name, null, System.Drawing.ColorTranslator.ToHtml((Color)color));
+                writer.WriteAttributeString("ss", name, null, GetHTML((Color)color));
         }
 
         public static void WriteExcelAttribute(this XmlWriter writer, string name, int? number)

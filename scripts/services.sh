@@ -12,3 +12,15 @@ start_display() {
   export DISPLAY=":$n"
   while [ ! -e "/tmp/.X11-unix/X$n" ]; do sleep 0.2; done
 }
+
+# CUPS, the print system that System.Drawing reads the installed printers from on Mono.
+start_cups() {
+  if ! lpstat -r 2>/dev/null | grep -q "scheduler is running"; then
+    cupsd -f &
+    STARTED+=($!)
+    until lpstat -r 2>/dev/null | grep -q "scheduler is running"; do sleep 0.2; done
+  fi
+  for printer in Tipovi_Office Tipovi_Archive; do
+    lpstat -p "$printer" >/dev/null 2>&1 || lpadmin -p "$printer" -E -v file:///dev/null
+  done
+}

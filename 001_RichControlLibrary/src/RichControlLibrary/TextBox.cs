@@ -20,6 +20,9 @@ namespace RichControlLibrary
             : base()
         {
             _promptTextColor = SystemColors.GrayText;
+            // Mono's base constructor sets ForeColor, which OnForeColorChanged took as a value
+            // color; the value color stays unset so that it follows the parent.
+            _valueForeColor = Color.Empty;
 
             this.UpdatePrompt();
         }
@@ -193,16 +196,16 @@ namespace RichControlLibrary
                 {
                     _isPromptDisplaying = false;
                     base.Text = string.Empty;
-                    base.ForeColor = this.ValueForeColor;
-                    base.Font = this.ValueFont;
+                    base.ForeColor = _updatePromptForeColor = this.ValueForeColor;
+                    base.Font = _updatePromptFont = this.ValueFont;
                     base.Text = _valueText;
                 }
                 else
                 {
                     _isPromptDisplaying = true;
                     base.Text = string.Empty;
-                    base.ForeColor = this.PromptTextColor;
-                    base.Font = this.PromptFont;
+                    base.ForeColor = _updatePromptForeColor = this.PromptTextColor;
+                    base.Font = _updatePromptFont = this.PromptFont;
                     base.Text = _promptText;
                 }
 
@@ -236,9 +239,15 @@ namespace RichControlLibrary
 
         private bool _internalChange = false;
 
+        // The Font and ForeColor that UpdatePrompt last set. Mono's Control.ChangeParent calls
+        // OnFontChanged and OnForeColorChanged outside _internalChange after OnParentChanged, and
+        // what the prompt set must not become the value.
+        private Font _updatePromptFont;
+        private Color _updatePromptForeColor;
+
         protected override void OnForeColorChanged(EventArgs e)
         {
-            if (!_internalChange)
+            if (!_internalChange && base.ForeColor != _updatePromptForeColor)
             {
                 // A ForeColor set from outside becomes the value color. The prompt keeps
                 // PromptTextColor.
@@ -260,7 +269,7 @@ namespace RichControlLibrary
 
         protected override void OnFontChanged(EventArgs e)
         {
-            if (!_internalChange)
+            if (!_internalChange && base.Font != _updatePromptFont)
             {
                 // A Font set from outside becomes the value font. The prompt derives from it.
                 _valueFont = base.Font;

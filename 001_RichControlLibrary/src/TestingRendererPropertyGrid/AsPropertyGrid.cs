@@ -25,8 +25,9 @@ namespace TestingRendererPropertyGrid
 		{
 			ToolStripRenderer = new ToolStripProfessionalRenderer();
 
-			// Accessing the private doccomment (HelpPane) Control
-			m_snap = GetType().BaseType.InvokeMember( "doccomment",
+			// Accessing the private help pane Control: doccomment on .NET, help_panel on Mono
+			string helpPane = typeof( PropertyGrid ).GetField( "doccomment", BindingFlags.NonPublic | BindingFlags.Instance ) != null ? "doccomment" : "help_panel";
+			m_snap = GetType().BaseType.InvokeMember( helpPane,
 				BindingFlags.NonPublic | BindingFlags.Instance | BindingFlags.GetField,
 				null, this, null ) as Control;
 		}

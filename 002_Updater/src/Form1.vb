@@ -68,7 +68,7 @@ Public Class Form1
                     If (iVerzijaNova > iVerzijaStara) Then
                         MsgBox("Nadogradnja za aplikaciju je pronađena na poslužitelju", MsgBoxStyle.Information)
                         btnProvijeri.Text = "Instaliraj nadogradnju"
-                        LinkLabel1.Visible = True
+                        LinkLabel1.Enabled = True
                         btnProvijeri.Enabled = True
                     Else
                         MsgBox("Nadogradnja za aplikaciju nije pronađena na poslužitelju", MsgBoxStyle.Information)

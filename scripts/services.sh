@@ -6,12 +6,14 @@ trap 'for p in "${STARTED[@]}"; do kill "$p" 2>/dev/null || true; done; rm -rf "
 
 start_display() {
   [ -n "${DISPLAY:-}" ] && return
-  local n=99
-  while [ -e "/tmp/.X$n-lock" ]; do n=$((n + 1)); done
-  Xvfb ":$n" -nolisten tcp >/dev/null 2>&1 &
+  local number
+  number=$(mktemp)
+  TEMPS+=("$number")
+  # Xvfb picks a free display and writes its number once it accepts clients.
+  Xvfb -displayfd 3 -nolisten tcp 3>"$number" >/dev/null 2>&1 &
   STARTED+=($!)
-  export DISPLAY=":$n"
-  while [ ! -e "/tmp/.X11-unix/X$n" ]; do sleep 0.2; done
+  until [ -s "$number" ]; do sleep 0.2; done
+  export DISPLAY=":$(cat "$number")"
 }
 
 # CUPS, the print system that System.Drawing reads the installed printers from on Mono.

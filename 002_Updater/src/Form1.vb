@@ -36,6 +36,7 @@ Public Class Form1
             lbOpis.Text = String.Empty
             Me.Enabled = True
             btnProvijeri.Text = "Provijeri nadogradnju"
+            btnProvijeri.Enabled = True
         End If
     End Sub 'webClient_DownloadFileCompleted
 

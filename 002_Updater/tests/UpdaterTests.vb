@@ -146,6 +146,7 @@ Public Class UpdaterTests
         WaitFor(Function() messages.Count = 2)
         Assert.StartsWith("Download nadogradnje nije završen: ", messages(1))
         Assert.Equal("Provijeri nadogradnju", Control("btnProvijeri").Text)
+        Assert.True(Control("btnProvijeri").Enabled)
         Assert.Empty(StandInsRan())
     End Sub
 

@@ -25,6 +25,8 @@ public class TextBoxTests
             Assert.Equal("Name", box.Text);
             Assert.Equal(SystemColors.GrayText, box.ForeColor);
             Assert.Equal(FontStyle.Bold | FontStyle.Italic, box.Font.Style);
+            box.PromptTextColor = Color.Red;
+            Assert.Equal(Color.Red, box.ForeColor);
 
             int valueChanges = 0;
             box.ValueTextChanged += (s, e) => valueChanges++;
@@ -42,6 +44,8 @@ public class TextBoxTests
             Assert.False(box.IsPromptDisplaying);
             Assert.Equal("Ana", box.Text);
             Assert.Equal(form.ForeColor, box.ForeColor);
+            box.ValueForeColor = Color.Blue;
+            Assert.Equal(Color.Blue, box.ForeColor);
 
             box.ValueText = "";
             Assert.True(box.IsPromptDisplaying);

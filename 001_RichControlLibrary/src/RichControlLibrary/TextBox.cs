@@ -90,6 +90,7 @@ namespace RichControlLibrary
             set
             {
                 _valueForeColor = value;
+                this.UpdatePrompt();
             }
         }
 
@@ -104,6 +105,7 @@ namespace RichControlLibrary
             set
             {
                 _promptTextColor = value;
+                this.UpdatePrompt();
             }
         }
 

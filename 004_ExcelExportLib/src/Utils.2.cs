@@ -39,7 +39,7 @@ namespace ExcelExportLib
 		{
 			if (value.HasValue)
 			{
-				writer.WriteAttributeString("ss", localName, null, value.ToString());
+				writer.WriteAttributeString("x", localName, null, value.ToString());
 			}
 		}
 

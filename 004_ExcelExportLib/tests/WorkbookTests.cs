@@ -144,7 +144,7 @@ public class WorkbookTests : IDisposable
             "<Border ss:Position=\"Top\" ss:Weight=\"1\" ss:Color=\"#ff0000\" />",
             "<Interior ss:Color=\"#ffff00\" ss:Pattern=\"Solid\" />",
             "<NumberFormat ss:Format=\"0.00\" />",
-            "<Font ss:Family=\"Swiss\" ss:Bold=\"1\" ss:Color=\"#0000ff\" ss:Size=\"11\" />",
+            "<Font x:Family=\"Swiss\" ss:Bold=\"1\" ss:Color=\"#0000ff\" ss:Size=\"11\" />",
             "<Cell ss:Index=\"1\" ss:StyleID=\"Header\">", "<Cell ss:Index=\"2\" ss:StyleID=\"Time\">");
         Assert.DoesNotContain("Unused", xml);
         Assert.False(ExcelCellStyle.styles.ContainsKey("Unused"));

@@ -23,6 +23,13 @@ Public Class Form1
                 Application.DoEvents()
             End While
             progres.Value = progres.Value + 1
+            If updateProces.ExitCode <> 0 Then
+                MessageBox.Show("Instalacija nadogradnje nije završena: izlazni kod " & updateProces.ExitCode)
+                lbOpis.Text = String.Empty
+                btnProvijeri.Text = "Provijeri nadogradnju"
+                btnProvijeri.Enabled = True
+                Exit Sub
+            End If
             Dim dlgresults As DialogResult = MessageBox.Show("Nadogradnja je uspiješno završena.", _
                                                             "Nadogradnja", MessageBoxButtons.OK, MessageBoxIcon.Information)
             updateProces = New Process()
@@ -52,20 +59,20 @@ Public Class Form1
                     lbOpis.Text = "Kontaktiram poslužitelj ..."
                     progres.Value = 0
                     progres.Maximum = 2
-                    Dim mystream As Stream = klijent.OpenRead("http://download.example/Instalacije/PutninalogNET4WEB/Verzija.txt")
-                    Dim sr As New StreamReader(mystream)
-                    Dim strVerzijaNova As String = sr.ReadLine
-                    sr.Close()
-                    mystream.Close()
+                    Dim strVerzijaNova As String
+                    Using mystream As Stream = klijent.OpenRead("http://download.example/Instalacije/PutninalogNET4WEB/Verzija.txt"), _
+                          sr As New StreamReader(mystream)
+                        strVerzijaNova = sr.ReadLine
+                    End Using
                     Application.DoEvents()
                     lbOpis.Text = "Provjeravam verziju ..."
                     progres.Value = progres.Value + 1
                     Dim tokens() As String = strVerzijaNova.Split(".".ToCharArray())
-                    Dim iVerzijaNova As Integer = CInt(tokens(0)) * 1000 + CInt(tokens(1)) * 100 + _
-                                                  CInt(tokens(2)) * 10 + CInt(tokens(3))
+                    Dim iVerzijaNova As New Version(CInt(tokens(0)), CInt(tokens(1)), _
+                                                  CInt(tokens(2)), CInt(tokens(3)))
                     tokens = strVerzijaStara.Split(".".ToCharArray())
-                    Dim iVerzijaStara As Integer = CInt(tokens(0)) * 1000 + CInt(tokens(1)) * 100 + _
-                                                  CInt(tokens(2)) * 10 + CInt(tokens(3))
+                    Dim iVerzijaStara As New Version(CInt(tokens(0)), CInt(tokens(1)), _
+                                                  CInt(tokens(2)), CInt(tokens(3)))
                     If (iVerzijaNova > iVerzijaStara) Then
                         MsgBox("Nadogradnja za aplikaciju je pronađena na poslužitelju", MsgBoxStyle.Information)
                         btnProvijeri.Text = "Instaliraj nadogradnju"

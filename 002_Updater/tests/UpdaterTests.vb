@@ -115,6 +115,15 @@ Public Class UpdaterTests
     End Sub
 
     <Fact>
+    Public Sub CheckComparesTheVersionsPartByPart()
+        Register("SOFTWARE\Drabera\PutniNalogNET4WEB", "1.0.0.12")
+        File.WriteAllText(Path.Combine(Offer, "Verzija.txt"), "1.0.1.0")
+        Open()
+        Click("btnProvijeri")
+        Assert.Equal({Found}, messages)
+    End Sub
+
+    <Fact>
     Public Sub CheckReportsAnUnreachableServer()
         WebRequest.DefaultWebProxy = New WebProxy("http://127.0.0.1:1/")
         Open()

@@ -6,6 +6,8 @@ using Xunit;
 
 public class AsPropertyGridTests
 {
+    private class DerivedGrid : AsPropertyGrid { }
+
     [Fact]
     public void HelpPaneFollowsTheRenderMode()
     {
@@ -36,6 +38,12 @@ public class AsPropertyGridTests
             grid.HelpBackgroundImage = own;
             Assert.Same(own, pane.BackgroundImage);
             ToolStripManager.RenderMode = ToolStripManagerRenderMode.Professional;
+
+            grid.Dispose();
+            ToolStripManager.RenderMode = ToolStripManagerRenderMode.System;
+            Assert.Equal(colors.ToolStripGradientMiddle, grid.LineColor);
+            ToolStripManager.RenderMode = ToolStripManagerRenderMode.Professional;
         }
+        new DerivedGrid().Dispose();
     }
 }

@@ -48,8 +48,14 @@ public class MonitorTests
             form.Up(Keys.C);
             form.Down(Keys.D);
             form.Up(Keys.D);
+            monitor.Resume();
+            monitor.Pause();
+            form.Down(Keys.F);
+            monitor.Dispose();
             monitor.Dispose();
             form.Down(Keys.E);
+            Assert.Throws<ObjectDisposedException>(() => monitor.Pause());
+            Assert.Throws<ObjectDisposedException>(() => monitor.Resume());
 
             Assert.Equal(new[] { "down A", "down B", "up A", "down D", "up D" }, events);
         }

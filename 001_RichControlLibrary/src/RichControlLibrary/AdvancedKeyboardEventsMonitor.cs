@@ -105,6 +105,9 @@ namespace RichControlLibrary
 
         public void Pause()
         {
+            if (_control == null)
+                throw new ObjectDisposedException(GetType().Name);
+
             // Clearing the list here means keys released while paused are not left recorded as
             // held.
             _control.KeyDown -= new KeyEventHandler(control_KeyDown);
@@ -114,6 +117,13 @@ namespace RichControlLibrary
 
         public void Resume()
         {
+            if (_control == null)
+                throw new ObjectDisposedException(GetType().Name);
+
+            // Detaching first keeps a Resume while not paused from attaching the handlers twice,
+            // which a later Pause would only half undo.
+            _control.KeyDown -= new KeyEventHandler(control_KeyDown);
+            _control.KeyUp -= new KeyEventHandler(control_KeyUp);
             _control.KeyDown += new KeyEventHandler(control_KeyDown);
             _control.KeyUp += new KeyEventHandler(control_KeyUp);
 
@@ -136,6 +146,10 @@ namespace RichControlLibrary
 
         private void Unregister()
         {
+            // Safe to call repeatedly, so a second Dispose does nothing.
+            if (this._control == null)
+                return;
+
             // Pause uses _control, so it has to run before the reference is dropped.
             this.Pause();
             this._control = null;

@@ -139,6 +139,9 @@ namespace RichControlLibrary
             }
         }
 
+        private Font _italicPromptBase;
+        private Font _italicPromptFont;
+
         protected Font PromptFont
         {
             get
@@ -146,8 +149,13 @@ namespace RichControlLibrary
                 if (_showPromptInItalic)
                 {
                     // Italic is added to the value style, so a Bold value font gives a Bold|Italic
-                    // prompt.
-                    return new Font(ValueFont, ValueFont.Style | FontStyle.Italic);
+                    // prompt. It is made again only when the value font changes, not on each update.
+                    if (_italicPromptFont == null || !_italicPromptBase.Equals(ValueFont))
+                    {
+                        _italicPromptBase = ValueFont;
+                        _italicPromptFont = new Font(ValueFont, ValueFont.Style | FontStyle.Italic);
+                    }
+                    return _italicPromptFont;
                 }
 
                 return ValueFont;

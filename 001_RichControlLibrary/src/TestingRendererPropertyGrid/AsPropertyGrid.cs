@@ -17,6 +17,7 @@ namespace TestingRendererPropertyGrid
 	{
 		private Control m_snap;
 		private EventHandler m_snapResize;
+		private Bitmap m_gradient;
 
 		/// <summary>
 		/// Initialize renderer and snap
@@ -27,7 +28,7 @@ namespace TestingRendererPropertyGrid
 
 			// Accessing the private help pane Control: doccomment on .NET, help_panel on Mono
 			string helpPane = typeof( PropertyGrid ).GetField( "doccomment", BindingFlags.NonPublic | BindingFlags.Instance ) != null ? "doccomment" : "help_panel";
-			m_snap = GetType().BaseType.InvokeMember( helpPane,
+			m_snap = typeof( PropertyGrid ).InvokeMember( helpPane,
 				BindingFlags.NonPublic | BindingFlags.Instance | BindingFlags.GetField,
 				null, this, null ) as Control;
 		}
@@ -58,18 +59,29 @@ namespace TestingRendererPropertyGrid
 			base.OnHandleCreated( e );
 
 			// add system colors changed
-			SystemColorsChanged += delegate( object sender, EventArgs ea )
-			{
-				setRendererAndColor();
-			};
+			SystemColorsChanged += rendererOrColorChanged;
 
 			// add renderer changed
-			ToolStripManager.RendererChanged += delegate( object sender, EventArgs ea )
-			{
-				setRendererAndColor();
-			};
+			ToolStripManager.RendererChanged += rendererOrColorChanged;
 
 			// renderer and color
+			setRendererAndColor();
+		}
+
+		/// <summary>
+		/// Remove the event listeners; the static RendererChanged would otherwise keep a disposed
+		/// grid alive, and a recreated handle would add them a second time
+		/// </summary>
+		protected override void OnHandleDestroyed(EventArgs e)
+		{
+			SystemColorsChanged -= rendererOrColorChanged;
+			ToolStripManager.RendererChanged -= rendererOrColorChanged;
+
+			base.OnHandleDestroyed( e );
+		}
+
+		private void rendererOrColorChanged(object sender, EventArgs ea)
+		{
 			setRendererAndColor();
 		}
 
@@ -120,6 +132,11 @@ namespace TestingRendererPropertyGrid
 							LineColor = proRender.ColorTable.ToolStripGradientMiddle;
 							HelpBackColor = c1;
 							HelpBackgroundImage = image;
+
+							// The image it replaces was made here too and is no longer shown.
+							if( m_gradient != null )
+								m_gradient.Dispose();
+							m_gradient = image;
 						};
 						m_snap.Resize += m_snapResize;
 

@@ -61,7 +61,7 @@ namespace ExcelExportLib
                 if (_cellStyle != null && ExcelCellStyle.styles.ContainsKey(_cellStyle))
                     ExcelCellStyle.styles[_cellStyle].TimesUsed--;
                 _cellStyle = value;
-                if(ExcelCellStyle.styles.ContainsKey(_cellStyle))
+                if (_cellStyle != null && ExcelCellStyle.styles.ContainsKey(_cellStyle))
                     ExcelCellStyle.styles[_cellStyle].TimesUsed++;
             }
         }
@@ -91,16 +91,16 @@ namespace ExcelExportLib
            {
                case(eDateType.Date):
                    type = eCellType.Date;
-                   // Assumes styles already holds entries named "Date", "DateTime" and "Time".
-                   ExcelCellStyle.styles["Date"].TimesUsed++;
+                   // Puts the style back in styles when an earlier CleanUpStyles dropped it.
+                   ExcelCellStyle.UseDateStyle("Date");
                    break;
                case(eDateType.DateTime):
                    type = eCellType.DateTime;
-                   ExcelCellStyle.styles["DateTime"].TimesUsed++;
+                   ExcelCellStyle.UseDateStyle("DateTime");
                    break;
                case(eDateType.Time):
                    type = eCellType.Time;
-                   ExcelCellStyle.styles["Time"].TimesUsed++;
+                   ExcelCellStyle.UseDateStyle("Time");
                    break;
                // Any other value leaves type at its default and counts no style.
                default:

@@ -86,6 +86,24 @@ namespace ExcelExportLib
 			ExcelCellStyle time_style = ExcelCellStyle.AddCellStyle("Time");
 			time_style.numberFormat = "h:mm;@";
 			styleAssociation[eCellType.Time] = "Time";
+			foreach (string date_style_name in styleAssociation.Values)
+				dateStyles[date_style_name] = styles[date_style_name];
+		}
+
+		/// <summary>
+		/// Date, DateTime and Time as the static constructor made them, kept for UseDateStyle.
+		/// </summary>
+		private static Dictionary<string, ExcelCellStyle> dateStyles = new Dictionary<string, ExcelCellStyle>();
+
+		/// <summary>
+		/// Counts one more use of the Date, DateTime or Time style, putting it back in styles first
+		/// when CleanUpStyles has removed it.
+		/// </summary>
+		internal static void UseDateStyle(string style_name)
+		{
+			if (!styles.ContainsKey(style_name))
+				styles[style_name] = dateStyles[style_name];
+			styles[style_name].TimesUsed++;
 		}
 
 		/// <summary>

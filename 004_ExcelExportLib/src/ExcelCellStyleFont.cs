@@ -62,7 +62,7 @@ namespace ExcelExportLib
             if (font.Bold)
                 this.Bold = true;
             if (font.Underline)
-                this.Underline = eFontUnderline.SingleAccounting;
+                this.Underline = eFontUnderline.Single;
             if (font.Italic)
                 this.Italic = true;
             // Font.Size is measured in the font's Unit and is copied without conversion.

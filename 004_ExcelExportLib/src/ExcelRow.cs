@@ -108,6 +108,8 @@ namespace ExcelExportLib
         /// </summary>
         public ExcelCell AddCell(int cindex, ExcelCell ec)
         {
+            if (ec.parent_row != null)
+                throw new System.ArgumentException("Same cell object already added in some row. Create new cell object!");
             // Lower indexes fill gaps. Raising lastCellIndex makes later appends follow the
             // highest index.
             if (CheckCellIndex(cindex)) throw new SystemException("Cell with index " + cindex + " already exists!");

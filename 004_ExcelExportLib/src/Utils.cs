@@ -2,6 +2,7 @@ using System.Drawing;
 using System.Xml;
 using System.Text;
 using System;
+using System.Globalization;
 
 namespace ExcelExportLib 
 {
@@ -9,7 +10,7 @@ namespace ExcelExportLib
     {
         /// <summary>
         /// Builds the date part as year, then month and day zero-padded to two digits (month 3, day
-        /// 5 give "-03-05"), then "T" and the current culture's long time string.
+        /// 5 give "-03-05"), then "T" and the 24-hour time with hours padded to two digits.
         /// </summary>
         public static string GetExcelDate(this DateTime date)
         {
@@ -22,7 +23,7 @@ namespace ExcelExportLib
             sb.Append("T");
 
             //Time
-            string time = date.ToLongTimeString();
+            string time = date.ToString("H:mm:ss", CultureInfo.InvariantCulture);
             if ((time.IndexOf(':')) == 1)//need an hour without leading zero, e.g. 4:00:00. If so, then add zero
             {
                 sb.Append('0');

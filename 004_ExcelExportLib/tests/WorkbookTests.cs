@@ -67,7 +67,9 @@ public class WorkbookTests : IDisposable
         first.SkipRow();
         ExcelRow dates = first.AddRow();
         dates.AddCell(eDateType.Date, when);
-        dates.AddCell(eDateType.DateTime, when);
+        Thread.CurrentThread.CurrentCulture = new CultureInfo("en-US");
+        try { dates.AddCell(eDateType.DateTime, when); }
+        finally { Thread.CurrentThread.CurrentCulture = culture; }
         dates.AddCell(eDateType.Time, when);
 
         ExcelCell target = second.AddRow(4).AddCell(3, new ExcelCell("target"));
@@ -100,7 +102,7 @@ public class WorkbookTests : IDisposable
             "<Data ss:Type=\"Number\">1234.5</Data>",
             "<Row ss:Index=\"3\">",
             "<Cell ss:Index=\"1\" ss:StyleID=\"Date\">", "<Data ss:Type=\"DateTime\">2026-03-05T14:30:00</Data>",
-            "<Cell ss:Index=\"2\" ss:StyleID=\"DateTime\">", "<Data ss:Type=\"DateTime\">",
+            "<Cell ss:Index=\"2\" ss:StyleID=\"DateTime\">", "<Data ss:Type=\"DateTime\">2026-03-05T14:30:00</Data>",
             "<Cell ss:Index=\"3\" ss:StyleID=\"Time\">", "<Data ss:Type=\"DateTime\">",
             "<Row ss:Index=\"7\">",
             "<Cell ss:Index=\"1\" ss:Formula=\"=R1C2*2\" ss:MergeAcross=\"2\" ss:MergeDown=\"1\">",
@@ -128,6 +130,7 @@ public class WorkbookTests : IDisposable
         header.wrapText = true;
         header.numberFormat = "0.00";
         ExcelCellStyle.AddCellStyle("Unused");
+        ExcelCellStyle.styles["Date"].TimesUsed = 0;
         ExcelDocument doc = new ExcelDocument { DocumentFont = "Verdana" };
         ExcelRow row = doc.AddTable("Sheet").AddRow();
         row.AddCell("Name").cellStyle = "Header";
@@ -148,6 +151,10 @@ public class WorkbookTests : IDisposable
             "<Cell ss:Index=\"1\" ss:StyleID=\"Header\">", "<Cell ss:Index=\"2\" ss:StyleID=\"Time\">");
         Assert.DoesNotContain("Unused", xml);
         Assert.False(ExcelCellStyle.styles.ContainsKey("Unused"));
+
+        ExcelDocument later = new ExcelDocument();
+        later.AddTable("Later").AddRow().AddCell(eDateType.Date, DateTime.Today);
+        AssertInOrder(Save(later), "<Style ss:ID=\"Date\">", "<NumberFormat ss:Format=\"dd/mm/yy;@\" />", "<Cell ss:Index=\"1\" ss:StyleID=\"Date\">");
     }
 
     [Fact]
@@ -161,7 +168,10 @@ public class WorkbookTests : IDisposable
         Assert.Equal(0, a.TimesUsed);
         Assert.Equal(0, b.TimesUsed);
         Assert.Equal("not registered", cell.cellStyle);
-        Assert.Equal("DateTime", new ExcelCell(eDateType.DateTime, DateTime.Now).cellStyle);
+        ExcelCell date = new ExcelCell(eDateType.DateTime, DateTime.Now) { cellStyle = "A" };
+        date.cellStyle = null;
+        Assert.Equal(0, a.TimesUsed);
+        Assert.Equal("DateTime", date.cellStyle);
         Assert.Null(new ExcelCell(1L).cellStyle);
     }
 

@@ -63,7 +63,7 @@ namespace RichControlLibrary
 		/// </summary>
 		public Size DraggedSize {
 			get	{
-				return new Size(Location.X - this._draggingAnchor.X, (Location.Y - this._draggingAnchor.Y));
+				return new Size(Location.X - this._draggingAnchor.X, Location.Y - this._draggingAnchor.Y);
 			}
 		}
 		
@@ -73,11 +73,11 @@ namespace RichControlLibrary
 		/// </summary>
 		public Rectangle DraggedBounds {
 			get {
-				var max_X = Location.X;
-				var max_Y = Location.Y;
-				var min_X = this._draggingAnchor.X;
-				var min_Y = this._draggingAnchor.Y;
-				return new Rectangle(Math.Min(max_X, min_X), Math.Min(max_Y, min_Y), Math.Abs(min_X - max_X), Math.Abs(min_Y - max_Y));
+				var locationX = Location.X;
+				var locationY = Location.Y;
+				var anchorX = this._draggingAnchor.X;
+				var anchorY = this._draggingAnchor.Y;
+				return new Rectangle(Math.Min(locationX, anchorX), Math.Min(locationY, anchorY), Math.Abs(anchorX - locationX), Math.Abs(anchorY - locationY));
 			}
 		}
 		
@@ -160,7 +160,7 @@ namespace RichControlLibrary
 		private void control_MouseMove(object sender, MouseEventArgs e)
 		{
 			// Movement since the previous event. From (10,20) to (13,18) this gives (3,-2).
-			this.LastMovedVector = new Size((e.Location.X - this._location.X), (e.Location.Y - this._location.Y));
+			this.LastMovedVector = new Size(e.Location.X - this._location.X, e.Location.Y - this._location.Y);
 			this.Location = e.Location;
 			this.OnMouseMove(this.CreateAdvancedMouseEventArgs(e));
 			// Any held button counts as dragging, and dragging starts on the first move with a

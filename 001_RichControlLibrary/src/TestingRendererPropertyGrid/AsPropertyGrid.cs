@@ -113,7 +113,7 @@ namespace TestingRendererPropertyGrid
 
 				default :
 					ToolStripProfessionalRenderer proRender = ToolStripManager.Renderer as ToolStripProfessionalRenderer;
-					if( proRender != default(ToolStripProfessionalRenderer) )
+					if( proRender != null )
 					{
 						// The bitmap is rebuilt on every resize because its size is fixed to the
 						// help area at creation, e.g. a 400x80 area gets a 400x80 image.

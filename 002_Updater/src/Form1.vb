@@ -30,8 +30,8 @@ Public Class Form1
                 btnProvijeri.Enabled = True
                 Exit Sub
             End If
-            Dim dlgresults As DialogResult = MessageBox.Show("Nadogradnja je uspiješno završena.", _
-                                                            "Nadogradnja", MessageBoxButtons.OK, MessageBoxIcon.Information)
+            MessageBox.Show("Nadogradnja je uspiješno završena.", _
+                            "Nadogradnja", MessageBoxButtons.OK, MessageBoxIcon.Information)
             updateProces = New Process()
             With updateProces
                 .StartInfo.FileName = strPath & "\" & "Putni nalog NET4WEB.exe"
@@ -52,7 +52,7 @@ Public Class Form1
         progres.Value = e.ProgressPercentage
     End Sub
 
-    Private Sub Button1_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles btnProvijeri.Click
+    Private Sub btnProvijeri_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles btnProvijeri.Click
         Select Case btnProvijeri.Text
             Case "Provijeri nadogradnju"
                 Try
@@ -68,12 +68,12 @@ Public Class Form1
                     lbOpis.Text = "Provjeravam verziju ..."
                     progres.Value = progres.Value + 1
                     Dim tokens() As String = strVerzijaNova.Split(".".ToCharArray())
-                    Dim iVerzijaNova As New Version(CInt(tokens(0)), CInt(tokens(1)), _
+                    Dim verzijaNova As New Version(CInt(tokens(0)), CInt(tokens(1)), _
                                                   CInt(tokens(2)), CInt(tokens(3)))
                     tokens = strVerzijaStara.Split(".".ToCharArray())
-                    Dim iVerzijaStara As New Version(CInt(tokens(0)), CInt(tokens(1)), _
+                    Dim verzijaStara As New Version(CInt(tokens(0)), CInt(tokens(1)), _
                                                   CInt(tokens(2)), CInt(tokens(3)))
-                    If (iVerzijaNova > iVerzijaStara) Then
+                    If (verzijaNova > verzijaStara) Then
                         MsgBox("Nadogradnja za aplikaciju je pronađena na poslužitelju", MsgBoxStyle.Information)
                         btnProvijeri.Text = "Instaliraj nadogradnju"
                         LinkLabel1.Enabled = True
@@ -92,7 +92,7 @@ Public Class Form1
                 End Try
 
             Case "Instaliraj nadogradnju"
-                lbDoci.Text() = String.Empty
+                lbDoci.Text = String.Empty
                 Dim uri As New Uri("http://download.example/Instalacije/PutninalogNET4WEB/PutniUpdateN4W.exe")
                 progres.Value = 0
                 progres.Maximum = 100
@@ -144,7 +144,7 @@ Public Class Form1
             Else
                 Dim directoryName As String = Path.GetDirectoryName( _
                                    System.Reflection.Assembly.GetExecutingAssembly().GetName().CodeBase)
-                Dim prefixCount As Integer = directoryName.IndexOf(New String(":".ToCharArray()))
+                Dim prefixCount As Integer = directoryName.IndexOf(":")
                 strPath = directoryName.Substring(prefixCount + 2)
             End If
         End If

@@ -1,8 +1,6 @@
 using System.ComponentModel;
 using System.Collections.ObjectModel;
 using System.Drawing.Printing;
-using System.Runtime.Versioning;
-using Microsoft.VisualBasic.CompilerServices;
 namespace Tipovi
 {
 	public class PrinterNameConverter : StringConverter
@@ -34,9 +32,8 @@ namespace Tipovi
 			// show up without restarting; with none installed the list is empty.
 			PrinterSettings.StringCollection Installed = PrinterSettings.InstalledPrinters;
 			if (Installed != null) {
-				foreach (object instobj in Installed) {
-					string tempString = Conversions.ToString(instobj);
-					Printers.Add(tempString);
+				foreach (string printer in Installed) {
+					Printers.Add(printer);
 				}
 			}
 			return new TypeConverter.StandardValuesCollection(Printers);

@@ -1,6 +1,3 @@
-using System;
-using System.Xml.Serialization;
-
 namespace ExcelExportLib 
 {
 	public enum eDateType

@@ -158,7 +158,7 @@ namespace ExcelExportLib
 		/// Removes every style whose TimesUsed is below 1; the registry is static, so this affects
 		/// all later exports in the process.
 		/// </summary>
-		public static void CleanUpStyles(ExcelDocument WorkSheet)
+		public static void CleanUpStyles(ExcelDocument document)
 		{
 			int index = 1;
 			// Keys are gathered first and removed afterwards because removing from a Dictionary

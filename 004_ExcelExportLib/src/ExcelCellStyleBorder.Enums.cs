@@ -1,8 +1,4 @@
-using System;
-using System.Diagnostics.CodeAnalysis;
 using System.Drawing;
-using System.Xml;
-using System.Xml.Serialization;
 
 namespace ExcelExportLib
 {

@@ -1,9 +1,3 @@
-using System;
-using System.Diagnostics.CodeAnalysis;
-using System.Drawing;
-using System.Xml;
-using System.Xml.Serialization;
-
 namespace ExcelExportLib
 {
 	public enum eFontFamily

@@ -99,7 +99,7 @@ namespace ExcelExportLib
                 writer.WriteExcelAttribute("StrikeThrough", ((bool)StrikeThrough).ToIntString());
 
             if (VerticalAlign != null)
-                writer.WriteExcelAttribute("VerticalAlign", ((eFontVerticalAlign)VerticalAlign).ToString());
+                writer.WriteExcelAttribute("VerticalAlign", VerticalAlign.ToString());
         }
     }
 }

@@ -148,8 +148,8 @@ namespace ExcelExportLib
         /// </summary>
         public bool CheckCellIndex(int index)
         {
-            foreach (ExcelCell col in cells)
-                if (col.index == index) return true;
+            foreach (ExcelCell cell in cells)
+                if (cell.index == index) return true;
             return false;
         }
 
@@ -184,9 +184,8 @@ namespace ExcelExportLib
         {
             writer.WriteExcelAttribute("Index", index);
 
-             CellComparer cellComparer = new CellComparer();
              // Sorts in place so cells are emitted in ascending index order within the row.
-             cells.Sort(cellComparer);
+             cells.Sort(new CellComparer());
 
              foreach (ExcelCell ecell in cells)
              {

@@ -217,8 +217,7 @@ namespace ExcelExportLib
             // caller has just opened.
             writer.WriteExcelAttribute("Name", tableName);
             writer.WriteStartElement("Table");
-                ColumnComparer ColumnComparerObject = new ColumnComparer();
-                columns.Sort(ColumnComparerObject);
+                columns.Sort(new ColumnComparer());
 
                 foreach (ExcelColumn col in columns)
                 {
@@ -227,8 +226,7 @@ namespace ExcelExportLib
                     writer.WriteEndElement();
                 }
  
-                RowComparer RowComparerObject = new RowComparer();
-                rows.Sort(RowComparerObject);
+                rows.Sort(new RowComparer());
 
                 foreach (ExcelRow row in rows)
                 {

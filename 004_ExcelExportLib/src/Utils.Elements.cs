@@ -1,7 +1,5 @@
 using System;
 using System.Xml;
-using System.Xml.Serialization;
-using System.Diagnostics.CodeAnalysis;
 using System.Drawing;
 
 namespace ExcelExportLib
